@@ -677,7 +677,7 @@ Public Class CompanyBO
     End Sub
 
     Private Sub CompanyBO_Navigated(ByVal e As MicroFour.StrataFrame.Business.NavigatedEventArgs) Handles MyBase.Navigated
-        _State.Filter = "whatever"
+        _State.Filter = "State = '" & CStr(CurrentRow("State")).Replace("'", "''") & "'"
     End Sub
 
 

@@ -20,9 +20,9 @@ Namespace MicroFour.StrataFrame.Business
         Protected FieldLengths As Dictionary(Of String, Integer)
 
         Private ReadOnly _Table As New DataTable()
-        ' Deleted rows stay in the view, so a deleted current row still reads its loaded values.
-        Private ReadOnly _View As New DataView(_Table, "", "", DataViewRowState.CurrentRows Or DataViewRowState.Deleted)
-        Private _Index As Integer
+        Private ReadOnly _View As New DataView(_Table)
+        ' Held until the next move, so a current row that is deleted still reads its loaded values.
+        Private _CurrentRow As DataRow
 
         Public Sub New()
             _Table.Columns.AddRange(CreateTableSchema())
@@ -33,10 +33,12 @@ Namespace MicroFour.StrataFrame.Business
             key.AutoIncrementStep = -1
             _Table.PrimaryKey = {key}
             InitFieldTypesAndLengths()
-            ' Only the first object of a type reads False: it hands the type's field descriptors to
-            ' TypeDescriptor, so bound controls read and write through them.
+            ' Only the first object of a type reads False: it hands the field descriptors to
+            ' TypeDescriptor for the type that they belong to and its subclasses, so bound controls
+            ' read and write through them.
             If Not AreCustomDescriptorsEvaluated Then
-                TypeDescriptor.AddProvider(New FieldDescriptionProvider(Me.GetType(), PropertyDescriptors), Me.GetType())
+                Dim businessType As Type = PropertyDescriptors.Values.First().ComponentType
+                TypeDescriptor.AddProvider(New FieldDescriptionProvider(businessType, PropertyDescriptors), businessType)
             End If
         End Sub
 
@@ -81,13 +83,13 @@ Namespace MicroFour.StrataFrame.Business
         ''' </summary>
         Public Sub FillDataTable(ByVal Command As DbCommand)
             DataSource.Fill(_Table, Database, TableSchema, Command)
-            _Index = 0
+            MoveToFirstRow()
             RaiseEvent CurrentDataTableRefilled()
         End Sub
 
         Public ReadOnly Property CurrentRow As DataRow
             Get
-                Return _View(_Index).Row
+                Return _CurrentRow
             End Get
         End Property
 
@@ -109,7 +111,7 @@ Namespace MicroFour.StrataFrame.Business
             End Get
             Set(ByVal Value As String)
                 _View.RowFilter = Value
-                _Index = 0
+                MoveToFirstRow()
             End Set
         End Property
 
@@ -117,16 +119,20 @@ Namespace MicroFour.StrataFrame.Business
         ''' Makes the row at Index in the view current and raises Navigated.
         ''' </summary>
         Public Sub Navigate(ByVal Index As Integer)
-            _Index = Index
+            _CurrentRow = _View(Index).Row
             RaiseEvent Navigated(New NavigatedEventArgs())
+        End Sub
+
+        Private Sub MoveToFirstRow()
+            _CurrentRow = If(_View.Count > 0, _View(0).Row, Nothing)
         End Sub
 
         ''' <summary>
         ''' Adds a row, makes it current and raises SetDefaultValues.
         ''' </summary>
         Public Sub NewRow()
-            _Table.Rows.Add(_Table.NewRow())
-            _Index = _View.Count - 1
+            _CurrentRow = _Table.NewRow()
+            _Table.Rows.Add(_CurrentRow)
             RaiseEvent SetDefaultValues()
         End Sub
 

@@ -1,5 +1,4 @@
-Namespace ComplexBOSample
-Public Class StateBO
+Partial Public Class StateBO
     Inherits MicroFour.StrataFrame.Business.BusinessLayer
 
     Public Enum StateBOFieldNames
@@ -566,13 +565,11 @@ Public Class StateBO
 #End Region
 
 End Class
-End Namespace
 
 ''' <summary>
-''' This class is ComplexBOSample.StateBO. It is not Partial and sits in a different namespace from
-''' ComplexBOSample.ComplexBOSample.StateBO, so the handlers here do not apply to that type.
+''' The rules and defaults handlers of ComplexBOSample.StateBO, the other part of the class above.
 ''' </summary>
-Public Class StateBO
+Partial Public Class StateBO
     Inherits MicroFour.StrataFrame.Business.BusinessLayer
 
     ''' <summary>
