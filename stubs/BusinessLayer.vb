@@ -26,7 +26,7 @@ Namespace MicroFour.StrataFrame.Business
 
         Public Sub New()
             _Table.Columns.AddRange(CreateTableSchema())
-            ' New rows take negative keys until the database gives them theirs.
+            ' New rows take negative keys, so they never clash with the loaded ones.
             Dim key As DataColumn = _Table.Columns(PrimaryKeyField)
             key.AutoIncrement = True
             key.AutoIncrementSeed = -1
