@@ -671,13 +671,13 @@ Public Class CompanyBO
         ' The state code is passed as a parameter, not placed into the SQL text.
         Dim cmd As New SqlCommand("SELECT * FROM State WHERE State.State = @State")
         ' Only the row current at refill time is used, so navigating to another row does not
-        ' reload the state. A DBNull State value makes CStr throw.
-        cmd.Parameters.AddWithValue("@State", CStr(CurrentRow("State")))
+        ' reload the state. With no current row, or a DBNull State, no state row matches.
+        cmd.Parameters.AddWithValue("@State", If(CurrentRow Is Nothing, DBNull.Value, CurrentRow("State")))
         _State.FillDataTable(cmd)
     End Sub
 
     Private Sub CompanyBO_Navigated(ByVal e As MicroFour.StrataFrame.Business.NavigatedEventArgs) Handles MyBase.Navigated
-        _State.Filter = "State = '" & CStr(CurrentRow("State")).Replace("'", "''") & "'"
+        _State.Filter = "State = '" & CurrentRow("State").ToString().Replace("'", "''") & "'"
     End Sub
 
 

@@ -8,8 +8,8 @@ Imports Npgsql
 Imports Xunit
 
 ''' <summary>
-''' One test a job of shared/JOBS.md, on rows of their own in the Sample database: two companies, the
-''' first in TX and the second in CA, and a TX state row.
+''' One test a job of shared/JOBS.md, on rows of their own in the Sample database: three companies, the
+''' first in TX, the second in CA and the third with no state, and a TX state row.
 ''' </summary>
 Public Class JobTests
 
@@ -18,6 +18,7 @@ Public Class JobTests
         Const Company As String = "INSERT INTO Company VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)"
         Execute(Company, 1, "C1", "Acme", "1 Main", "Suite 2", "Austin", "TX", "73301")
         Execute(Company, 2, "C2", "Bolt", "9 Pine", "", "Fresno", "CA", "93650")
+        Execute(Company, 3, "C3", "Cole", "3 Elm", "", "Reno", DBNull.Value, "89501")
         Execute("INSERT INTO State VALUES (@p0, @p1, @p2, @p3, @p4, @p5)", 10, "TX", "Texas", "73301", "79999", "53")
     End Sub
 
@@ -71,10 +72,16 @@ Public Class JobTests
 
     <Fact>
     Public Sub Job3_FillLoadsTheCompanysState()
-        Dim state As StateBO = FilledCompanies().State
+        Dim companies As CompanyBO = FilledCompanies()
+        Dim state As StateBO = companies.State
         Assert.Equal(1, state.Count)
         Assert.Equal("Texas", state.StateName)
         Assert.Equal("73301", state.ZipCodeLowest)
+        ' A refill with no company, or with a company of no state, leaves the state empty.
+        companies.FillDataTable(New SqlCommand("SELECT * FROM Company WHERE CompanyMasterID = 0"))
+        Assert.Equal(0, state.Count)
+        companies.FillDataTable(New SqlCommand("SELECT * FROM Company WHERE CompanyMasterID = 3"))
+        Assert.Equal(0, state.Count)
     End Sub
 
     <Fact>
@@ -84,6 +91,8 @@ Public Class JobTests
         Assert.Equal(0, companies.State.Count)
         companies.Navigate(0)
         Assert.Equal("Texas", companies.State.StateName)
+        companies.Navigate(2)
+        Assert.Equal(0, companies.State.Count)
     End Sub
 
     <Fact>
