@@ -167,11 +167,11 @@ Public Class CompanyBO
 #Region " AddBrokenRule "
 
     ''' <summary>
-    ''' The enum overloads cast the field to System.Enum so the base class can resolve it by name.
+    ''' The enum overloads reach the base class's System.Enum overload, which resolves the field by name.
     ''' The string overloads take the column name as written in AllFieldNames.
     ''' </summary>
     Protected Overloads Sub AddBrokenRule(ByVal Field As CompanyBOFieldNames, ByVal ErrorMessage As String)
-        MyBase.AddBrokenRule(CType(Field, System.Enum), ErrorMessage)
+        MyBase.AddBrokenRule(Field, ErrorMessage)
     End Sub
 
     Protected Overloads Sub AddBrokenRule(ByVal FieldName As String, ByVal ErrorMessage As String)
@@ -179,7 +179,7 @@ Public Class CompanyBO
     End Sub
 
     Protected Overloads Sub AddBrokenRuleByKey(ByVal Field As CompanyBOFieldNames, ByVal ErrorMessageKey As String)
-        MyBase.AddBrokenRuleByKey(CType(Field, System.Enum), ErrorMessageKey)
+        MyBase.AddBrokenRuleByKey(Field, ErrorMessageKey)
     End Sub
 
     Protected Overloads Sub AddBrokenRuleByKey(ByVal FieldName As String, ByVal ErrorMessageKey As String)
